@@ -15,15 +15,16 @@ Class QD02System
 
     'Enumerate all ringlight devices connected
     Public Function EnumerateRinglights() As Int32
-        ' A positive value is the device count; zero or negative means no usable device.
+        ' A positive value is the bit mask of devices present (bit i = address i); zero or negative
+        ' means no usable device.
         Dim ret As Int32 = QD02_Enumerate()
 
         Select Case ret
             Case Is > 0
-                'Number of devices present
+                'Bit mask of devices present
                 Return ret
             ' An empty bus is reported as DEVICE_NOT_FOUND, and every failure returns 0, so
-            ' callers only ever see a count.
+            ' callers only ever see a mask.
             Case 0
                 'Nothing found -- return error
                 ret = QD02Api.QD02_ERR.DEVICE_NOT_FOUND

@@ -10,8 +10,8 @@ Public Class frmDeviceSelect
     Private Sub SelectDevice(ByVal logaddr As Integer)
         Dim f As New frmQD02(logaddr)
         f.Show()
-        ' Exit this form once the selection has been made
-        Me.Close()
+        ' Exit this form once the selection has been made, after the click that made it is handled
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
     End Sub
 
     ''' <summary>

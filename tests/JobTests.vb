@@ -38,6 +38,8 @@ Public Class JobTests
         Dim buttons As RadioButton() = selection.Controls(0).Controls.OfType(Of RadioButton)().ToArray()
         Assert.Equal({True, False, True, False, False, False, False, False}, buttons.Select(Function(b) b.Enabled))
         buttons(2).Checked = True
+        ' The selection window closes once the click has been handled, not under it.
+        Assert.False(selection.IsDisposed)
         Dim f As frmQD02 = DeviceWindow(selection)
         Assert.Equal("QD02 Device 2", f.Text)
         f.Close()

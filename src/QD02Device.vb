@@ -132,6 +132,7 @@ Class QD02Device
 
         'Open device and start watching for notifications
         ret = QD02_Open(MyLogAddr, MyHwRev)
+        ErrorDetect(ret)
         ' A Thread can be started only once, so Open may be called only once per instance; a
         ' second call throws.
         MonitorThread.Start()

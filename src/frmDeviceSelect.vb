@@ -48,7 +48,7 @@ Public Class frmDeviceSelect
             .Location = New Point(RMARGIN, RMARGIN)
             .Size = New System.Drawing.Size(420, 50)
         End With
-        For i As Integer = 0 To 7
+        For i As Integer = 0 To QD02Api.MAX_NUM_DEVICES - 1
             Dim rb As New RadioButton
             rb.Text = i.ToString
             ' Buttons sit 50 pixels apart, so address 7 starts at x = 370 and ends at 410, inside

@@ -57,8 +57,8 @@ Public Class frmDeviceSelect
             rb.Width = RBWIDTH
             ' Bit i of the mask marks a board at address i; e.g. mask 5 (binary 101) enables only
             ' addresses 0 and 2.
-            rb.Enabled = If((mask And 1 << i) = 0, False, True)
-            If rb.Enabled = True Then
+            rb.Enabled = (mask And 1 << i) <> 0
+            If rb.Enabled Then
                 AddHandler rb.CheckedChanged, AddressOf rbDeviceSelectHandler
                 devcount += 1
                 onlydev = i
